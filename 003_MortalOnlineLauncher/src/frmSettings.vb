@@ -312,42 +312,42 @@ Public Class frmSettings
         End If
     End Function
 
-    Private Sub Text_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub Text_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtPort.KeyPress, txtConnections.KeyPress, txtDownloadLimit.KeyPress, txtLimitUpload.KeyPress
         ' Asc supplies the character code that TrapKey compares.
         e.Handled = TrapKey(Asc(e.KeyChar))
     End Sub
 
-    Private Sub chkLimitUpload_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub chkLimitUpload_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkLimitUpload.CheckedChanged
         Enable_Fields()
     End Sub
 
-    Private Sub chkLimitDownload_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub chkLimitDownload_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkLimitDownload.CheckedChanged
         Enable_Fields()
     End Sub
 
-    Private Sub chkUPnP_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub chkUPnP_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkUPnP.CheckedChanged
         Enable_Fields()
     End Sub
 
-    Private Sub txtLimitUpload_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub txtLimitUpload_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtLimitUpload.TextChanged
         ' A cleared box is refilled with "0", which keeps the text numeric for IsNumeric in
         ' OK_Button_Click; for the port and connections, that 0 then becomes the default on OK.
         If txtLimitUpload.Text.Trim = "" Then txtLimitUpload.Text = 0
     End Sub
 
-    Private Sub txtDownloadLimit_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub txtDownloadLimit_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtDownloadLimit.TextChanged
         If txtDownloadLimit.Text.Trim = "" Then txtDownloadLimit.Text = 0
     End Sub
 
-    Private Sub txtPort_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub txtPort_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtPort.TextChanged
         If txtPort.Text.Trim = "" Then txtPort.Text = 0
     End Sub
 
-    Private Sub txtConnections_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub txtConnections_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtConnections.TextChanged
         If txtConnections.Text.Trim = "" Then txtConnections.Text = 0
     End Sub
 
-    Private Sub butUPnP_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub butUPnP_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles butUPnP.Click
         'Test UPnP
         Try
             ' The failure message quotes the port stored in My.Settings, not the one currently in
