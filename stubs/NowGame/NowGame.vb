@@ -1,0 +1,7 @@
+' Stand-in for the game executable (not rebuilt): records the arguments it was started with in
+' NowGame.args beside itself and exits.
+Module NowGame
+    Sub Main(ByVal args() As String)
+        File.WriteAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "NowGame.args"), String.Join(" ", args))
+    End Sub
+End Module
