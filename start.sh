@@ -63,4 +63,4 @@ export MONO_IOMAP=all http_proxy=http://127.0.0.1:8080 no_proxy=
 cd "$inst"
 if [ "$1" = updater ]; then mono updater.exe; else mono "Mortal Online Launcher.exe"; fi
 # The updater starts the launcher and the launcher the updater or the game: wait for them all.
-while pgrep -f "mono .*$inst" >/dev/null || pgrep -f "mono (updater|Mortal)" >/dev/null; do sleep 1; done
+while pgrep -f "updater.exe|Mortal Online Launcher.exe|NowGame.exe" >/dev/null; do sleep 1; done
