@@ -52,7 +52,8 @@ payload = read(installer) + b"\0" * 2000000
 put(patch + "/seed/mopatch101.exe", payload)
 pieces = b"".join(hashlib.sha1(payload[i:i + 262144]).digest() for i in range(0, len(payload), 262144))
 info = b"d6:lengthi%de4:name14:mopatch101.exe12:piece lengthi262144e6:pieces%d:" % (len(payload), len(pieces)) + pieces + b"e"
-put(patch + "/patches/mopatch101.torrent", b"d8:announce27:http://127.0.0.1/announce4:info" + info + b"e")
+announce = b"http://www.gamepatch.example/announce"
+put(patch + "/patches/mopatch101.torrent", b"d8:announce%d:%s4:info%se" % (len(announce), announce, info))
 put(patch + "/webseeds.txt", "http://www.gamepatch.example/seed/")
 PY
 python3 stubs/server.py "$www" --port 8080 --rate "${RATE:-400000}" & server=$!
