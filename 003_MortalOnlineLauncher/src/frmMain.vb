@@ -563,7 +563,7 @@ Partial Public Class frmMain
             AddHandler manager.TorrentStateChanged, AddressOf TorrentStateChanged
 
             'Enable web seeds.
-            tmrWebSeeds.Enabled = True
+            Me.Invoke(New MethodInvoker(Sub() tmrWebSeeds.Enabled = True))
 
             If Not manager.Torrent Is Nothing Then
                 For Each file As TorrentFile In manager.Torrent.Files
@@ -604,7 +604,7 @@ Partial Public Class frmMain
             blShowProgressBar = True
 
             'Start the download timer.
-            tmrTorrent.Enabled = True
+            Me.Invoke(New MethodInvoker(Sub() tmrTorrent.Enabled = True))
 
             While manager.State <> TorrentState.Seeding And manager.State <> TorrentState.Stopped
                 inPercent = Math.Floor(manager.Progress)
@@ -614,10 +614,10 @@ Partial Public Class frmMain
             End While
 
             'Disable web seeds.
-            tmrWebSeeds.Enabled = False
+            Me.Invoke(New MethodInvoker(Sub() tmrWebSeeds.Enabled = False))
 
             'Disable download timer.
-            tmrTorrent.Enabled = False
+            Me.Invoke(New MethodInvoker(Sub() tmrTorrent.Enabled = False))
 
             blShowProgressBar = False
             inPercent = 0
