@@ -1,0 +1,123 @@
+Imports System.IO.Compression
+Imports Launcher = Mortal_Online_Launcher.frmMain
+Imports LauncherSettings = Mortal_Online_Launcher.My.MySettings
+
+<TestFixture>
+Public Class LauncherTests
+    Const Base As String = "http://www.gamepatch.example/"
+
+    ' Runs the launcher's check with the server knowing this test process as the current launcher
+    ' and the given updater; returns the console text and the form.
+    Private Function Check(ByVal game() As Byte, ByVal revisions As String, ByVal updater As String, ByVal serverUpdater() As Byte) As String
+        Dim folder As String = TempFolder()
+        Dim monitor As String = Path.Combine(folder, "NowGame.exe")
+        File.WriteAllBytes(monitor, game)
+        Serve(Base & "patchhash.txt", Md5(File.ReadAllBytes(Application.ExecutablePath)))
+        Serve(Base & "updaterhash.txt", Md5(serverUpdater))
+        Serve("http://mirror.gamepatch.example/updater.exe", serverUpdater)
+        Serve(Base & "revisions.txt", revisions)
+        Using form As New Launcher
+            SetField(form, "stMonitorFile", monitor)
+            SetField(form, "stUpdaterFile", updater)
+            CallPrivate(form, "CheckPatch")
+            Return GetField(form, "stConsole")
+        End Using
+    End Function
+
+    Private Function CurrentUpdater() As String
+        Dim updater As String = Path.Combine(TempFolder(), "updater.exe")
+        File.WriteAllBytes(updater, GameBytes())
+        Return updater
+    End Function
+
+    <Test>
+    Public Sub RevisionCheck()
+        Dim game() As Byte = {1, 2, 3}
+        Dim revisions As String = Md5(game) & ",102" & vbLf & "00,101"
+        Assert.That(Check(game, revisions, CurrentUpdater, GameBytes), [Is].EqualTo("Client is up to date." & vbCrLf & "Ready!"))
+        Assert.That(Check({9}, revisions, CurrentUpdater, GameBytes), Does.StartWith("Unknown file version!"))
+    End Sub
+
+    <Test>
+    Public Sub NewUpdaterReplacesTheOldOne()
+        Dim updater As String = CurrentUpdater()
+        Dim newer() As Byte = GameBytes.Concat({CByte(0)}).ToArray
+        Check({1}, Md5({1}) & ",102", updater, newer)
+        Assert.That(File.ReadAllBytes(updater), [Is].EqualTo(newer))
+    End Sub
+
+    <Test>
+    Public Sub PatchExitCodes()
+        Using form As New Launcher
+            CallPrivate(form, "PatchLevel", 0)
+            Assert.That(GetField(form, "stConsole"), [Is].EqualTo("Installing patch... done."))
+            CallPrivate(form, "PatchLevel", 5)
+            Assert.That(GetField(form, "stConsole"), Does.EndWith("The patch was aborted by the user."))
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub PatchNotes()
+        Dim gz As New MemoryStream
+        Using zip As New GZipStream(gz, CompressionMode.Compress, True)
+            Dim rtf() As Byte = System.Text.Encoding.ASCII.GetBytes("{\rtf1 notes\par }")
+            zip.Write(rtf, 0, rtf.Length)
+        End Using
+        gz.WriteByte(0)
+        Serve(Base & "launchernotes.mof", gz.ToArray)
+        Using form As New Launcher
+            CallPrivate(form, "BackgroundProcess")
+            Assert.That(GetField(form, "stNotes"), [Is].EqualTo("{\rtf1 notes\par }"))
+            Unserve(Base & "launchernotes.mof")
+            CallPrivate(form, "BackgroundProcess")
+            Assert.That(GetField(form, "stNotes"), Does.Contain("Error getting patch notes"))
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub MusicChoiceIsRemembered()
+        LauncherSettings.Default.MusicEnabled = True
+        Using form As New Launcher
+            SetField(form, "blMusicPlaying", True)
+            CallPrivate(form, "butMusic_Click", form, EventArgs.Empty)
+            Assert.That(LauncherSettings.Default.MusicEnabled, [Is].False)
+            CallPrivate(form, "butMusic_Click", form, EventArgs.Empty)
+            Assert.That(LauncherSettings.Default.MusicEnabled, [Is].True)
+        End Using
+    End Sub
+End Class
+
+<TestFixture>
+Public Class SettingsTests
+    <Test>
+    Public Sub OkAppliesFallbacksAndWritesTheIni()
+        Dim ini As String = Path.Combine(TempFolder(), "NowEngine.ini")
+        Using form As New Mortal_Online_Launcher.frmSettings
+            SetField(form, "stIniFile", ini)
+            form.Show()
+            Assert.That(File.Exists(ini), "ini created from NowEngine")
+            GetField(form, "txtPort").Text = "0"
+            GetField(form, "txtConnections").Text = ""
+            GetField(form, "chkLimitUpload").Checked = True
+            GetField(form, "txtLimitUpload").Text = "3"
+            GetField(form, "chkLimitDownload").Checked = False
+            GetField(form, "cbVSync").Checked = True
+            CallPrivate(form, "OK_Button_Click", form, EventArgs.Empty)
+        End Using
+        Dim settings = LauncherSettings.Default
+        Assert.That({settings.TorrentPort, settings.MaxConnections, settings.UploadLimit, settings.DownloadLimit}, [Is].EqualTo({1108, 200, 10, 0}))
+        Assert.That(New Mortal_Online_Launcher.IniReader(ini).ReadBoolean("SystemSettings", "UseVsync", False), [Is].True)
+    End Sub
+
+    <Test>
+    Public Sub IniRoundTrip()
+        Dim reader As New Mortal_Online_Launcher.IniReader(Path.Combine(TempFolder(), "a.ini"))
+        reader.Write("SystemSettings", "ResX", 1280)
+        reader.Write("SystemSettings", "UseVsync", True)
+        reader.Write("Engine.Engine", "Name", "x")
+        Assert.That(reader.ReadInteger("SystemSettings", "ResX", 0), [Is].EqualTo(1280))
+        Assert.That(reader.ReadBoolean("SystemSettings", "UseVsync", False), [Is].True)
+        Assert.That(reader.ReadString("Engine.Engine", "Name", ""), [Is].EqualTo("x"))
+        Assert.That(reader.ReadInteger("SystemSettings", "Missing", 7), [Is].EqualTo(7))
+    End Sub
+End Class
