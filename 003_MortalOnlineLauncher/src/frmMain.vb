@@ -434,6 +434,7 @@ Partial Public Class frmMain
                     File.Move(stUpdaterFile & ".temp", stUpdaterFile)
                     Process.Start(stUpdaterFile)
                     Application.Exit()
+                    Exit Sub
                 End If
 
                 stConsole = "Scanning launcher..."
