@@ -1,5 +1,5 @@
 ' Stand-in for the game executable (not rebuilt): records the arguments it was started with in
-' NowGame.args beside itself and exits.
+' NowGame.args in its base directory and exits.
 Module NowGame
     Sub Main(ByVal args() As String)
         File.WriteAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "NowGame.args"), String.Join(" ", args))
