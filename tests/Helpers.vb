@@ -46,6 +46,15 @@ Module Helpers
         Return folder
     End Function
 
+    ' Waits up to 30 s for a file that a started program writes and returns its text.
+    Function WaitForFile(ByVal name As String) As String
+        For i As Integer = 1 To 300
+            If File.Exists(name) Then Return File.ReadAllText(name)
+            Threading.Thread.Sleep(100)
+        Next
+        Return Nothing
+    End Function
+
     ' The game stand-in: a small program that can be started.
     Function GameBytes() As Byte()
         Return File.ReadAllBytes(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "NowGame.exe"))

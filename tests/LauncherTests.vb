@@ -6,19 +6,24 @@ Imports LauncherSettings = Mortal_Online_Launcher.My.MySettings
 Public Class LauncherTests
     Const Base As String = "http://www.gamepatch.example/"
 
-    ' Runs the launcher's check with the server knowing this test process as the current launcher
-    ' and the given updater; returns the console text and the form.
-    Private Function Check(ByVal game() As Byte, ByVal revisions As String, ByVal updater As String, ByVal serverUpdater() As Byte) As String
+    ' Runs the launcher's check with the server knowing this test process (or the given hash) as the
+    ' current launcher and the given updater; the game file lies where patches in the downloads
+    ' folder find it; returns the console text.
+    Private Function Check(ByVal game() As Byte, ByVal revisions As String, ByVal updater As String, ByVal serverUpdater() As Byte, Optional ByVal launcherHash As String = Nothing) As String
         Dim folder As String = TempFolder()
-        Dim monitor As String = Path.Combine(folder, "NowGame.exe")
+        Dim monitor As String = Path.Combine(folder, "UnrealEngine3", "Binaries", "Win32", "NowGame.exe")
+        Directory.CreateDirectory(Path.GetDirectoryName(monitor))
         File.WriteAllBytes(monitor, game)
-        Serve(Base & "patchhash.txt", Md5(File.ReadAllBytes(Application.ExecutablePath)))
+        Serve(Base & "patchhash.txt", If(launcherHash, Md5(File.ReadAllBytes(Application.ExecutablePath))))
         Serve(Base & "updaterhash.txt", Md5(serverUpdater))
         Serve("http://mirror.gamepatch.example/updater.exe", serverUpdater)
         Serve(Base & "revisions.txt", revisions)
         Using form As New Launcher
             SetField(form, "stMonitorFile", monitor)
             SetField(form, "stUpdaterFile", updater)
+            SetField(form, "stDownloadsPath", folder)
+            SetField(form, "stPatchFolder", Path.Combine(folder, "patches"))
+            CallPrivate(form, "CreateHandle")
             CallPrivate(form, "CheckPatch")
             Return GetField(form, "stConsole")
         End Using
@@ -44,6 +49,50 @@ Public Class LauncherTests
         Dim newer() As Byte = GameBytes.Concat({CByte(0)}).ToArray
         Check({1}, Md5({1}) & ",102", updater, newer)
         Assert.That(File.ReadAllBytes(updater), [Is].EqualTo(newer))
+    End Sub
+
+    <Test>
+    Public Sub NewLauncherStartsTheUpdater()
+        Dim updater As String = CurrentUpdater()
+        Check({1}, Md5({1}) & ",102", updater, GameBytes, "00")
+        Assert.That(WaitForFile(Path.Combine(Path.GetDirectoryName(updater), "NowGame.args")), [Is].EqualTo(""))
+    End Sub
+
+    <Test>
+    Public Sub TorrentPatchBringsTheGameUpToDate()
+        Dim game() As Byte = {1, 2, 3}
+        Dim patched() As Byte = game.Concat(System.Text.Encoding.ASCII.GetBytes("revision" & vbLf)).ToArray
+        Dim installer() As Byte = File.ReadAllBytes(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "PatchInstaller.exe"))
+        Serve(Base & "patches/mopatch101.torrent", "d4:infod6:lengthi" & installer.Length & "e4:name14:mopatch101.exeee")
+        Serve(Base & "seed/mopatch101.exe", installer)
+        Serve(Base & "webseeds.txt", Base & "seed/")
+        Dim revisions As String = Md5(patched) & ",102" & vbLf & Md5(game) & ",101"
+        Assert.That(Check(game, revisions, CurrentUpdater, GameBytes), [Is].EqualTo("Client is up to date." & vbCrLf & "Ready!"))
+    End Sub
+
+    <Test>
+    Public Sub PlayStartsTheGame()
+        Dim game As String = Path.Combine(TempFolder(), "NowGame.exe")
+        File.WriteAllBytes(game, GameBytes)
+        Using form As New Launcher
+            SetField(form, "blPlayEnabled", True)
+            SetField(form, "stGameExecutable", game)
+            SetField(form, "t", New Threading.Thread(New Threading.ThreadStart(AddressOf Application.DoEvents)))
+            SetField(form, "t2", GetField(form, "t"))
+            CallPrivate(form, "butPlay_Click", form, EventArgs.Empty)
+        End Using
+        Assert.That(WaitForFile(Path.Combine(Path.GetDirectoryName(game), "NowGame.args")), [Is].EqualTo("-hdL7jhsD"))
+    End Sub
+
+    <Test>
+    Public Sub ClosingWhileDownloadingAsksFirst()
+        Using form As New Launcher, answer As New Timer With {.Interval = 500, .Enabled = True}
+            AddHandler answer.Tick, Sub() Application.OpenForms(Application.OpenForms.Count - 1).Close()
+            SetField(form, "blDownloading", True)
+            Dim closing As New FormClosingEventArgs(CloseReason.UserClosing, False)
+            CallPrivate(form, "frmMain_FormClosing", form, closing)
+            Assert.That(closing.Cancel, [Is].True)
+        End Using
     End Sub
 
     <Test>
