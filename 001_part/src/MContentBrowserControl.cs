@@ -436,6 +436,20 @@ internal unsafe partial class MContentBrowserControl : ContentBrowser.IContentBr
         return Bitmap;
     }
 
+    /// <summary>
+    /// Writes the thumbnail's Bgr32 pixels over the whole bitmap, with the same 4-bytes-per-pixel
+    /// stride as CreateBitmapSourceForThumbnail; a thumbnail with no image data leaves it as it is.
+    /// </summary>
+    public void CopyThumbnailToWriteableBitmap(FObjectThumbnail* InThumbnail, WriteableBitmap InBitmap)
+    {
+        TArray<byte>* ImageData = InThumbnail->AccessImageData();
+        if (ImageData->Num() > 0)
+        {
+            Int32Rect Area = new Int32Rect(0, 0, InThumbnail->GetImageWidth(), InThumbnail->GetImageHeight());
+            InBitmap.WritePixels(Area, new IntPtr(ImageData->GetData()), ImageData->Num(), InThumbnail->GetImageWidth() * 4);
+        }
+    }
+
     public virtual NameSet GetAssetTypeNames()
     {
         return AssetTypeNames;
@@ -694,6 +708,37 @@ internal unsafe partial class MContentBrowserControl : ContentBrowser.IContentBr
         OnObjectModification(InObject, AssetStatusUpdateFlags.LoadedStatus);
     }
 
+    /// <summary>
+    /// Adds the status flags and asks for an asset view update, a quick update unless a full one is
+    /// already due, which refreshes the object's item in place. It never queues the object, because
+    /// ConditionalUpdateAssetView replays the queue through this method.
+    /// </summary>
+    public void OnObjectModification(UObject* InObject, AssetStatusUpdateFlags InUpdateFlags)
+    {
+        if (InObject != null)
+        {
+            AssetUpdateFlags |= (uint)InUpdateFlags;
+            bAssetViewUpdateRequested = true;
+        }
+    }
+
+    /// <summary>
+    /// Queues the objects (the native side's object array) for the next tick, where
+    /// ConditionalUpdateAssetView turns the sync into an asset view update.
+    /// </summary>
+    public void SyncToObjects(fp* InObjects)
+    {
+        TArray<UObject*>* Objects = (TArray<UObject*>*)InObjects;
+        if (CallbackEventSyncObjects.IsValid())
+        {
+            for (int ObjectIndex = 0; ObjectIndex < Objects->Num(); ObjectIndex++)
+            {
+                CallbackEventSyncObjects.Get()->Push((*Objects)[ObjectIndex]);
+            }
+            bAssetViewSyncRequested = true;
+        }
+    }
+
     public void RequestSCCStateUpdate()
     {
         bIsSCCStateDirty = true;
@@ -709,6 +754,37 @@ internal unsafe partial class MContentBrowserControl : ContentBrowser.IContentBr
         if (!bUpdateUIOnly)
         {
             bCollectionListUpdateRequested = true;
+        }
+    }
+
+    /// <summary>
+    /// A UI-only request replays the queued modifications with the given status flags on the next
+    /// tick; any other mode starts a new query. The second argument, 0 from every caller, has no
+    /// use that the callers show and is ignored.
+    /// </summary>
+    public void RequestAssetListUpdate(AssetListRefreshMode InRefreshMode, int InReserved, uint InUpdateFlags)
+    {
+        AssetUpdateFlags |= InUpdateFlags;
+        if (InRefreshMode == AssetListRefreshMode.UIOnly)
+        {
+            bAssetViewUpdateUIRequested = true;
+        }
+        else
+        {
+            bAssetViewUpdateRequested = true;
+        }
+    }
+
+    /// <summary>
+    /// Like RequestCollectionListUpdate: a full request also rebuilds the tree before the UI sync.
+    /// The second argument, 0 from every caller, is ignored as in RequestAssetListUpdate.
+    /// </summary>
+    public void RequestPackageListUpdate(bool bUpdateUIOnly, int InReserved)
+    {
+        bPackageListUpdateUIRequested = true;
+        if (!bUpdateUIOnly)
+        {
+            bPackageListUpdateRequested = true;
         }
     }
 
@@ -894,6 +970,19 @@ internal unsafe partial class MContentBrowserControl : ContentBrowser.IContentBr
         {
             bCollectionListUpdateUIRequested = false;
             UpdateCollectionsListUI();
+        }
+    }
+
+    /// <summary>
+    /// Drains the source control flag set by RequestSCCStateUpdate, or runs when forced, by
+    /// refreshing every package node in the sources tree.
+    /// </summary>
+    protected void ConditionalUpdateSCC(int bForceUpdate)
+    {
+        if (bIsSCCStateDirty || bForceUpdate != 0)
+        {
+            bIsSCCStateDirty = false;
+            UpdatePackagesTreeUI();
         }
     }
 
