@@ -54,7 +54,7 @@ Public Class LauncherTests
     <Test>
     Public Sub NewLauncherStartsTheUpdater()
         Dim updater As String = CurrentUpdater()
-        Check({1}, Md5({1}) & ",102", updater, GameBytes, "00")
+        Assert.That(Check({1}, Md5({1}) & ",102", updater, GameBytes, "00"), [Is].EqualTo("Scanning launcher..."))
         Assert.That(WaitForFile(Path.Combine(Path.GetDirectoryName(updater), "NowGame.args")), [Is].EqualTo(""))
     End Sub
 
@@ -68,6 +68,34 @@ Public Class LauncherTests
         Serve(Base & "webseeds.txt", Base & "seed/")
         Dim revisions As String = Md5(patched) & ",102" & vbLf & Md5(game) & ",101"
         Assert.That(Check(game, revisions, CurrentUpdater, GameBytes), [Is].EqualTo("Client is up to date." & vbCrLf & "Ready!"))
+    End Sub
+
+    <Test>
+    Public Sub StoppedDownloadEndsInAnError()
+        Dim folder As String = TempFolder()
+        Serve(Base & "patches/mopatch100.torrent", "d4:infod6:lengthi10e4:name14:mopatch100.exeee")
+        Serve(Base & "webseeds.txt", Base & "seed/")
+        Using form As New Launcher
+            SetField(form, "stDownloadsPath", folder)
+            SetField(form, "stPatchFolder", Path.Combine(folder, "patches"))
+            CallPrivate(form, "CreateHandle")
+            Dim managerField = form.GetType.Assembly.GetType("Mortal_Online_Launcher.modTorrent").GetField("manager")
+            managerField.SetValue(Nothing, Nothing)
+            Dim result As Object = Nothing
+            Dim worker As New Threading.Thread(Sub() result = CallPrivate(form, "GetPatch", "mopatch100.torrent")) With {.IsBackground = True}
+            worker.Start()
+            Do Until managerField.GetValue(Nothing) IsNot Nothing AndAlso managerField.GetValue(Nothing).State.ToString = "Downloading"
+                Application.DoEvents()
+            Loop
+            managerField.GetValue(Nothing).Stop()
+            For i As Integer = 1 To 300
+                If Not worker.IsAlive Then Exit For
+                Application.DoEvents()
+                Threading.Thread.Sleep(100)
+            Next
+            Assert.That(result, [Is].False)
+            Assert.That(GetField(form, "stConsole"), Does.StartWith("Download error!"))
+        End Using
     End Sub
 
     <Test>

@@ -27,12 +27,17 @@ Public Class UpdaterTests
         Serve("http://files.launcherfiles.example/support/support_a.dat", "a")
         Serve("http://files.launcherfiles.example/support/support_b.dat", "b")
 
-        Dim console As String = RunUpdater(launcher, "support_a.dat," & Md5({AscW("a"c)}) & vbLf & "support_b.dat," & Md5({AscW("b"c)}))
+        File.Delete(Path.Combine(here, "support_c.dat"))
+        Serve("http://files.launcherfiles.example/support/support_c.dat", "c")
+
+        ' A name with no hash is fetched when missing; the list may end with a newline.
+        Dim console As String = RunUpdater(launcher, "support_a.dat," & Md5({AscW("a"c)}) & vbLf & "support_b.dat," & Md5({AscW("b"c)}) & vbLf & "support_c.dat" & vbLf)
 
         Assert.That(console, Does.Not.StartWith("Error"))
         Assert.That(File.ReadAllBytes(launcher), [Is].EqualTo(game))
         Assert.That(File.ReadAllText(Path.Combine(here, "support_a.dat")), [Is].EqualTo("a"))
         Assert.That(File.ReadAllText(Path.Combine(here, "support_b.dat")), [Is].EqualTo("b"))
+        Assert.That(File.ReadAllText(Path.Combine(here, "support_c.dat")), [Is].EqualTo("c"))
     End Sub
 
     <Test>

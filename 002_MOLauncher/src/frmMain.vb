@@ -75,7 +75,7 @@ Public Class frmMain
                 stDownHash = objReader.ReadToEnd
             End Using
 
-            If stDownHash <> stCurHash Then
+            If String.Compare(stDownHash.Trim, stCurHash, True) <> 0 Then
                 stConsole = "Downloading new launcher..."
                 Dim wbClientToDown As New WebClient
                 wbClientToDown.DownloadFile(stPatcherURL, stLauncherExe & ".temp")
@@ -86,23 +86,25 @@ Public Class frmMain
             stConsole = "Checking for support updates..."
             Dim wbClientSupport As New WebClient
             Dim stmSupport As Stream = wbClient.OpenRead(stSupportHashURL)
-            Dim objSupReader As New StreamReader(stmSupport)
             Dim stSupHashStore As String
-            stSupHashStore = objSupReader.ReadToEnd
+            Using objSupReader As New StreamReader(stmSupport)
+                stSupHashStore = objSupReader.ReadToEnd
+            End Using
             Dim stFiles() As String
             Dim stIndividual As String
             Dim stAddFiles() As String
             Dim stPath As String
             stFiles = stSupHashStore.Split(vbLf)
             For Each stIndividual In stFiles
-                stAddFiles = stIndividual.Split(",")
+                stAddFiles = stIndividual.Trim.Split(",")
+                If stAddFiles(0) = "" Then Continue For
                 stPath = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, stAddFiles(0))
                 If IsInsideFolder(AppDomain.CurrentDomain.BaseDirectory, stPath) = False Then
                     Throw New Exception("Invalid support file name: " & stAddFiles(0))
                 End If
                 If File.Exists(stPath) = False Then
                     DownloadSupport(stAddFiles(0), stPath)
-                ElseIf stAddFiles(1) <> MD5CalcFile(stPath) Then
+                ElseIf stAddFiles.Length > 1 AndAlso String.Compare(stAddFiles(1), MD5CalcFile(stPath), True) <> 0 Then
                     DownloadSupport(stAddFiles(0), stPath)
                 End If
             Next

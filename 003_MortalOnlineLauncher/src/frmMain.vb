@@ -11,16 +11,16 @@ Imports MonoTorrent.Dht
 Imports MonoTorrent.Dht.Listeners
 
 Partial Public Class frmMain
-    Private Declare Function SetWindowLong Lib "user32" Alias "SetWindowLongA" (ByVal hwnd As Long, ByVal nIndex As Long, ByVal dwNewLong As Long) As Long
+    Private Declare Function SetWindowLong Lib "user32" Alias "SetWindowLongA" (ByVal hwnd As Integer, ByVal nIndex As Integer, ByVal dwNewLong As Integer) As Integer
 
     Private Declare Function SendMessage Lib "user32.dll" Alias "SendMessageA" (ByVal hWnd As IntPtr, ByVal msg As Int32, ByVal ByValwParam As Int32, ByVal lParam As Int32) As Integer
 
-    Private Declare Function GetWindowLong Lib "user32" Alias "GetWindowLongA" (ByVal hwnd As Long, ByVal nIndex As Long) As Long
+    Private Declare Function GetWindowLong Lib "user32" Alias "GetWindowLongA" (ByVal hwnd As Integer, ByVal nIndex As Integer) As Integer
 
     Private Const GWL_EXSTYLE As Integer = (-20)
     Private Const WS_EX_TRANSPARENT As Long = &H20&
 
-    Private Declare Function SetLayeredWindowAttributes Lib "user32" (ByVal hwnd As Long, ByVal crKey As Long, ByVal bAlpha As Byte, ByVal dwFlags As Long) As Long
+    Private Declare Function SetLayeredWindowAttributes Lib "user32" (ByVal hwnd As Integer, ByVal crKey As Integer, ByVal bAlpha As Byte, ByVal dwFlags As Integer) As Integer
 
     Private Const LWA_COLORKEY As Integer = &H1
     Private Const LWA_ALPHA As Integer = &H2
@@ -449,7 +449,8 @@ Partial Public Class frmMain
 
                 If Not stLauncherVersion = stLauncherHash Then
                     Process.Start(stUpdaterFile)
-                    Me.Close()
+                    Me.Invoke(New MethodInvoker(AddressOf Close))
+                    Exit Sub
                 End If
             End If
 
@@ -484,7 +485,7 @@ Partial Public Class frmMain
                 If ctr > 1 Then
                     If GetPatch(stPatchPrefix & stGameVersion.Trim & stPatchSuffix) Then CheckPatch()
                 Else
-                    EnablePlay()
+                    Me.Invoke(New MethodInvoker(AddressOf EnablePlay))
                 End If
             Else
                 stConsole = "Unknown file version!" & vbCrLf & "Your installation is corrupted." & vbCrLf & "Please re-install the game client."
@@ -513,6 +514,7 @@ Partial Public Class frmMain
 
             stConsole = "Downloading " & stFileVersions & "..."
             inPercent = 0
+            inProgress = 0
 
             ''Setup request to download patch file.
             Dim request As HttpWebRequest = WebRequest.Create(stPatchURL & stFilename)
@@ -557,7 +559,7 @@ Partial Public Class frmMain
             tSettings.ConnectionRetentionFactor = 0
 
             'Start the torrent.
-            engine = New ClientEngine(New EngineSettings(stDownloadsPath, CInt(My.Settings.TorrentPort)))
+            engine = New ClientEngine(settings)
             torrent = Torrent.Load(Path.Combine(stPatchFolder, stFilename))
 
             manager = New TorrentManager(torrent, stDownloadsPath, tSettings)
@@ -626,17 +628,19 @@ Partial Public Class frmMain
 
             If blStatusOpen = True Then
                 blStatusOpen = False
-                frmStatus.Close()
+                Me.Invoke(New MethodInvoker(Sub() frmStatus.Close()))
             End If
 
-            RemoveHandler manager.TorrentStateChanged, AddressOf TorrentStateChanged
             stConsole = "Installing patch... please wait." + vbCrLf + vbCrLf + "This may take several minutes."
 
             manager.Stop()
+            RemoveHandler manager.TorrentStateChanged, AddressOf TorrentStateChanged
             System.IO.File.WriteAllBytes(nodes, dht.SaveNodes)
 
             'Set download to false.
             blDownloadStarted = False
+
+            If manager.Progress < 100 Then Throw New Exception("The patch download stopped before it was complete.")
 
             'Wait for file to be available.
             Do While Not File.Exists(Path.Combine(stDownloadsPath, stFilename))
@@ -674,9 +678,9 @@ Partial Public Class frmMain
         If e.NewState = TorrentState.Stopped Then
             If blStatusOpen = True Then
                 blStatusOpen = False
-                frmStatus.Close()
+                Me.Invoke(New MethodInvoker(Sub() frmStatus.Close()))
             End If
-            linkAdvanced.Visible = False
+            Me.Invoke(New MethodInvoker(Sub() linkAdvanced.Visible = False))
             engine.Unregister(manager)
             manager.Dispose()
             engine.Dispose()
@@ -850,8 +854,13 @@ Partial Public Class frmMain
             Dim DecompSize As Integer = BitConverter.ToInt32(Bytes4, 0)
             Stream.Position = 0
             Dim stTemp(DecompSize - 1) As Byte
-            'Perform the uncompression, puts it in stTemp()
-            GZipDecompressor.Read(stTemp, 0, DecompSize)
+            'Perform the uncompression, puts it in stTemp(); one Read may return only a part.
+            Dim intDone As Integer = 0
+            Do While intDone < DecompSize
+                Dim intRead As Integer = GZipDecompressor.Read(stTemp, intDone, DecompSize - intDone)
+                If intRead = 0 Then Exit Do
+                intDone += intRead
+            Loop
             'Release resources
             GZipDecompressor.Dispose()
             Stream.Dispose()
@@ -862,7 +871,7 @@ Partial Public Class frmMain
             Return enc.GetString(stTemp)
         Catch ex As Exception
             MessageBox.Show("Compression error!" & vbCrLf + ex.ToString)
-            Return False
+            Throw
         End Try
     End Function
 

@@ -18,32 +18,32 @@ Public Class frmSettings
 
     Private Sub OK_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OK_Button.Click
         'Set number fields 
-        If IsNumeric(txtPort.Text) AndAlso Convert.ToInt32(txtPort.Text) > 0 Then
+        If Integer.TryParse(txtPort.Text, Nothing) AndAlso Convert.ToInt32(txtPort.Text) > 0 Then
             My.Settings.TorrentPort = Convert.ToInt32(txtPort.Text)
         Else
             My.Settings.TorrentPort = 1108
         End If
 
         ' Same rule as the port, with 200 as the fallback connection count.
-        If IsNumeric(txtConnections.Text) AndAlso Convert.ToInt32(txtConnections.Text) > 0 Then
+        If Integer.TryParse(txtConnections.Text, Nothing) AndAlso Convert.ToInt32(txtConnections.Text) > 0 Then
             My.Settings.MaxConnections = Convert.ToInt32(txtConnections.Text)
         Else
             My.Settings.MaxConnections = 200
         End If
 
-        ' A stored limit of 0 means no limit: an unticked box, non-numeric text or a value of 0
+        ' A stored limit of 0 means no limit: an unticked box, non-numeric or too long text or a value of 0
         ' all store 0.
-        If IsNumeric(txtDownloadLimit.Text) AndAlso Convert.ToInt32(txtDownloadLimit.Text) > 0 And chkLimitDownload.Checked = True Then
+        If Integer.TryParse(txtDownloadLimit.Text, Nothing) AndAlso Convert.ToInt32(txtDownloadLimit.Text) > 0 And chkLimitDownload.Checked = True Then
             My.Settings.DownloadLimit = Convert.ToInt32(txtDownloadLimit.Text)
         Else
             My.Settings.DownloadLimit = 0
         End If
 
         ' A ticked upload limit is floored at 10 KB/sec: "25" stores 25, while "3" or "0" store
-        ' 10. An unticked box or non-numeric text stores 0, meaning no limit.
-        If IsNumeric(txtLimitUpload.Text) AndAlso Convert.ToInt32(txtLimitUpload.Text) > 9 And chkLimitUpload.Checked = True Then
+        ' 10. An unticked box or non-numeric or too long text stores 0, meaning no limit.
+        If Integer.TryParse(txtLimitUpload.Text, Nothing) AndAlso Convert.ToInt32(txtLimitUpload.Text) > 9 And chkLimitUpload.Checked = True Then
             My.Settings.UploadLimit = Convert.ToInt32(txtLimitUpload.Text)
-        ElseIf IsNumeric(txtLimitUpload.Text) AndAlso Convert.ToInt32(txtLimitUpload.Text) < 10 And chkLimitUpload.Checked = True Then
+        ElseIf Integer.TryParse(txtLimitUpload.Text, Nothing) AndAlso Convert.ToInt32(txtLimitUpload.Text) < 10 And chkLimitUpload.Checked = True Then
             My.Settings.UploadLimit = 10
         Else
             My.Settings.UploadLimit = 0
@@ -330,7 +330,7 @@ Public Class frmSettings
     End Sub
 
     Private Sub txtLimitUpload_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtLimitUpload.TextChanged
-        ' A cleared box is refilled with "0", which keeps the text numeric for IsNumeric in
+        ' A cleared box is refilled with "0", which keeps the text a number for
         ' OK_Button_Click; for the port and connections, that 0 then becomes the default on OK.
         If txtLimitUpload.Text.Trim = "" Then txtLimitUpload.Text = 0
     End Sub
