@@ -928,8 +928,8 @@ internal unsafe partial class MContentBrowserControl : ContentBrowser.IContentBr
             if (CallbackEventPackages.IsValid() && CallbackEventPackages.Get()->Num() > 0)
             {
                 CallbackEventPackages.Get()->Empty(0);
-                bPackageListUpdateUIRequested = true;
             }
+            bPackageListUpdateUIRequested = true;
             UpdatePackagesTree();
         }
 
