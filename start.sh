@@ -12,7 +12,7 @@ dotnet build Launchers.slnx -c Release -v q -nologo >/dev/null
 out() { echo "$1/bin/Release/net48"; }
 run=$PWD/run; inst=$run/install; www=$run/www; game=$inst/mortalonline/UnrealEngine3/Binaries/Win32
 rm -rf "$run"; mkdir -p "$inst" "$game" "$inst/mortalonline/UnrealEngine3/NowGame/Config"
-cp -r "$(out 003_MortalOnlineLauncher/src)"/. "$(out 002_MOLauncher/src)"/. "$inst"
+cp -r "$(out MortalOnlineLauncher/src)"/. "$(out MOLauncher/src)"/. "$inst"
 cp "$(out stubs/NowGame)/NowGame.exe" "$game/"
 python3 - "$inst" "$www" "$(out stubs/PatchInstaller)/PatchInstaller.exe" <<'PY'
 import gzip, hashlib, os, shutil, sys
