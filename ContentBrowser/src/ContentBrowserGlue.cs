@@ -1,4 +1,4 @@
-internal partial class Module1
+internal partial class ContentBrowserGlue
 {
 	/// <summary>
 	/// Event codes that the three OnCallbackEvent overloads compare against. Any event value not
@@ -15,20 +15,20 @@ internal partial class Module1
 	private const ContentBrowser.AssetStatusUpdateFlags ObjectModifiedStatusFlags = (ContentBrowser.AssetStatusUpdateFlags)1;
 
 	/// <summary>
-	/// Stores a four-lane vector register with every lane set to 0 in edv. It takes no input, so
-	/// repeated calls give the same result.
+	/// Stores a four-lane vector register with every lane set to 0 in VectorZero. It takes no input,
+	/// so repeated calls give the same result.
 	/// </summary>
 	internal static void InitZeroVector()
 	{
-		edv = MakeVectorRegister(0f, 0f, 0f, 0f);
+		VectorZero = MakeVectorRegister(0f, 0f, 0f, 0f);
 	}
 
 	/// <summary>
-	/// Stores a four-lane vector register with every lane set to 1 in eig.
+	/// Stores a four-lane vector register with every lane set to 1 in VectorOne.
 	/// </summary>
 	internal static void InitOneVector()
 	{
-		eig = MakeVectorRegister(1f, 1f, 1f, 1f);
+		VectorOne = MakeVectorRegister(1f, 1f, 1f, 1f);
 	}
 
 	/// <summary>
@@ -60,13 +60,12 @@ internal partial class Module1
 
 	/// <summary>
 	/// Gives a case-insensitive ordering of two classes: negative when A sorts first, zero when
-	/// equal, positive otherwise. Each side's string comes from the FString at byte 68 of whatever
-	/// gup returns for that class with argument 0, so this method and gup must agree on that
-	/// layout.
+	/// equal, positive otherwise. Each side's string comes from the FString at byte 68 of the class's
+	/// default object (GetDefaultObject with argument 0), so that object's layout must put it there.
 	/// </summary>
 	internal static unsafe int CompareClassesByName(UClass* A, UClass* B)
 	{
-		return appStricmp(ghq((FString*)((nint)gup(A, 0u) + 68)), ghq((FString*)((nint)gup(B, 0u) + 68)));
+		return appStricmp(GetStringChars((FString*)((nint)GetDefaultObject(A, 0u) + 68)), GetStringChars((FString*)((nint)GetDefaultObject(B, 0u) + 68)));
 	}
 
 	/// <summary>
@@ -77,11 +76,9 @@ internal partial class Module1
 	/// </summary>
 	internal static unsafe int GenerateSelectedAssetString(FContentBrowser* browser, FString* out_ResultString)
 	{
-		MContentBrowserControl control;
 		var result = 0;
-		var pointer = new System.IntPtr(*(int*)((nint)browser + 12));
-		System.Runtime.InteropServices.GCHandle handle = (System.Runtime.InteropServices.GCHandle)pointer;
-		control = (MContentBrowserControl)handle.Target;
+		var handle = (System.Runtime.InteropServices.GCHandle)new System.IntPtr(*(int*)((nint)browser + 12));
+		var control = (MContentBrowserControl)handle.Target;
 		if (control != null && out_ResultString != null)
 		{
 			result = control.GenerateSelectedAssetString(out_ResultString);
@@ -91,11 +88,11 @@ internal partial class Module1
 
 	/// <summary>
 	/// Turns the bool from gdh into 1 or 0 for native callers. The path string is first read out
-	/// through gcw.
+	/// through ToManagedString.
 	/// </summary>
 	internal static unsafe uint AssetPathCheckPrimary(FString* AssetPathName)
 	{
-		return (uint)(gdh(gcw(AssetPathName)) ? 1 : 0);
+		return (uint)(gdh(ToManagedString(AssetPathName)) ? 1 : 0);
 	}
 
 	/// <summary>
@@ -103,7 +100,7 @@ internal partial class Module1
 	/// </summary>
 	internal static unsafe uint AssetPathCheckSecondary(FString* AssetPathName)
 	{
-		return (uint)(gdi(gcw(AssetPathName)) ? 1 : 0);
+		return (uint)(gdi(ToManagedString(AssetPathName)) ? 1 : 0);
 	}
 
 	/// <summary>
@@ -133,17 +130,14 @@ internal partial class Module1
 	/// </summary>
 	internal static unsafe void Resize(FContentBrowser* browser, HWND__* hWndParent, int x, int y, int Width, int Height)
 	{
-		var pointer = new System.IntPtr(*(int*)((nint)browser + 12));
-		System.Runtime.InteropServices.GCHandle handle = (System.Runtime.InteropServices.GCHandle)pointer;
+		var handle = (System.Runtime.InteropServices.GCHandle)new System.IntPtr(*(int*)((nint)browser + 12));
 		((MContentBrowserControl)handle.Target).Resize(hWndParent, x, y, Width, Height);
 	}
 
 	internal static unsafe void SetFocus(FContentBrowser* browser)
 	{
-		MContentBrowserControl control;
-		var pointer = new System.IntPtr(*(int*)((nint)browser + 12));
-		System.Runtime.InteropServices.GCHandle handle = (System.Runtime.InteropServices.GCHandle)pointer;
-		control = (MContentBrowserControl)handle.Target;
+		var handle = (System.Runtime.InteropServices.GCHandle)new System.IntPtr(*(int*)((nint)browser + 12));
+		var control = (MContentBrowserControl)handle.Target;
 		if (control != null)
 		{
 			control.SetFocus();
@@ -157,10 +151,8 @@ internal partial class Module1
 	/// </summary>
 	internal static unsafe void Tick(FContentBrowser* browser, float DeltaTime)
 	{
-		MContentBrowserControl control;
-		var pointer = new System.IntPtr(*(int*)((nint)browser + 8));
-		System.Runtime.InteropServices.GCHandle handle = (System.Runtime.InteropServices.GCHandle)pointer;
-		control = (MContentBrowserControl)handle.Target;
+		var handle = (System.Runtime.InteropServices.GCHandle)new System.IntPtr(*(int*)((nint)browser + 8));
+		var control = (MContentBrowserControl)handle.Target;
 		if (control != null)
 		{
 			control.Tick();
@@ -173,10 +165,8 @@ internal partial class Module1
 	/// </summary>
 	internal static unsafe void SyncToObjects(FContentBrowser* browser, fp* InObjects)
 	{
-		MContentBrowserControl control;
-		var pointer = new System.IntPtr(*(int*)((nint)browser + 12));
-		System.Runtime.InteropServices.GCHandle handle = (System.Runtime.InteropServices.GCHandle)pointer;
-		control = (MContentBrowserControl)handle.Target;
+		var handle = (System.Runtime.InteropServices.GCHandle)new System.IntPtr(*(int*)((nint)browser + 12));
+		var control = (MContentBrowserControl)handle.Target;
 		if (control != null)
 		{
 			control.SyncToObjects(InObjects);
@@ -185,10 +175,8 @@ internal partial class Module1
 
 	internal static unsafe void GoToSearch(FContentBrowser* browser)
 	{
-		MContentBrowserControl control;
-		var pointer = new System.IntPtr(*(int*)((nint)browser + 12));
-		System.Runtime.InteropServices.GCHandle handle = (System.Runtime.InteropServices.GCHandle)pointer;
-		control = (MContentBrowserControl)handle.Target;
+		var handle = (System.Runtime.InteropServices.GCHandle)new System.IntPtr(*(int*)((nint)browser + 12));
+		var control = (MContentBrowserControl)handle.Target;
 		if (control != null)
 		{
 			control.GoToSearch();
@@ -240,10 +228,8 @@ internal partial class Module1
 	/// </summary>
 	internal static unsafe void OnCallbackEvent(FContentBrowser* browser, ECallbackEventType InType, uint InFlags)
 	{
-		MContentBrowserControl control;
-		var pointer = new System.IntPtr(*(int*)((nint)browser + 4));
-		System.Runtime.InteropServices.GCHandle handle = (System.Runtime.InteropServices.GCHandle)pointer;
-		control = (MContentBrowserControl)handle.Target;
+		var handle = (System.Runtime.InteropServices.GCHandle)new System.IntPtr(*(int*)((nint)browser + 4));
+		var control = (MContentBrowserControl)handle.Target;
 		if (control != null && InType == PackageEvent && (InFlags & 1u) != 0u)
 		{
 			control.RequestAssetListUpdate(AssetListRefreshMode.UIOnly, 0, 1u);
@@ -258,10 +244,8 @@ internal partial class Module1
 	/// </summary>
 	internal static unsafe void OnCallbackEvent(FContentBrowser* browser, ECallbackEventType Event, UObject* InObject)
 	{
-		MContentBrowserControl control;
-		var pointer = new System.IntPtr(*(int*)((nint)browser + 4));
-		System.Runtime.InteropServices.GCHandle handle = (System.Runtime.InteropServices.GCHandle)pointer;
-		control = (MContentBrowserControl)handle.Target;
+		var handle = (System.Runtime.InteropServices.GCHandle)new System.IntPtr(*(int*)((nint)browser + 4));
+		var control = (MContentBrowserControl)handle.Target;
 		if (control != null && Event == ObjectModifiedEvent)
 		{
 			control.OnObjectModification(InObject, ObjectModifiedStatusFlags);
@@ -274,10 +258,8 @@ internal partial class Module1
 	/// </summary>
 	internal static unsafe void OnBecameSelectionAuthority(FContentBrowser* browser)
 	{
-		MContentBrowserControl control;
-		var pointer = new System.IntPtr(*(int*)((nint)browser + 12));
-		System.Runtime.InteropServices.GCHandle handle = (System.Runtime.InteropServices.GCHandle)pointer;
-		control = (MContentBrowserControl)handle.Target;
+		var handle = (System.Runtime.InteropServices.GCHandle)new System.IntPtr(*(int*)((nint)browser + 12));
+		var control = (MContentBrowserControl)handle.Target;
 		if (control != null)
 		{
 			control.OnBecameSelectionAuthority();
@@ -291,10 +273,8 @@ internal partial class Module1
 	/// </summary>
 	internal static unsafe void OnYieldSelectionAuthority(FContentBrowser* browser)
 	{
-		MContentBrowserControl control;
-		var pointer = new System.IntPtr(*(int*)((nint)browser + 12));
-		System.Runtime.InteropServices.GCHandle handle = (System.Runtime.InteropServices.GCHandle)pointer;
-		control = (MContentBrowserControl)handle.Target;
+		var handle = (System.Runtime.InteropServices.GCHandle)new System.IntPtr(*(int*)((nint)browser + 12));
+		var control = (MContentBrowserControl)handle.Target;
 		if (control != null)
 		{
 			control.OnYieldSelectionAuthority();
@@ -312,25 +292,25 @@ internal partial class Module1
 	}
 
 	/// <summary>
-	/// Puts InTags in fuq's first tag-list argument and an empty list in the second.
+	/// Puts InTags in QueryAssets' first tag-list argument and an empty list in the second.
 	/// QueryAssetsWithAnyTags and QueryAssetsInCollections use the opposite slots. Results go to
 	/// OutAssetFullNames by reference.
 	/// </summary>
 	internal static unsafe void QueryAssetsWithAllTags(FGameAssetDatabase* database, System.Collections.Generic.List<string> InTags, ref System.Collections.Generic.List<string> OutAssetFullNames)
 	{
 		var noTags = new System.Collections.Generic.List<string>();
-		fuq(database, InTags, noTags, ref OutAssetFullNames);
+		QueryAssets(database, InTags, noTags, ref OutAssetFullNames);
 	}
 
 	internal static unsafe void QueryAssetsWithAnyTags(FGameAssetDatabase* database, System.Collections.Generic.ICollection<string> InTags, ref System.Collections.Generic.List<string> OutAssetFullNames)
 	{
 		var noTags = new System.Collections.Generic.List<string>();
-		fuq(database, noTags, InTags, ref OutAssetFullNames);
+		QueryAssets(database, noTags, InTags, ref OutAssetFullNames);
 	}
 
 	/// <summary>
 	/// Maps Shared to SharedCollection and every other type to PrivateCollection. It then passes
-	/// the tag built by MakeSystemTag to fut. The same mapping is repeated in each collection
+	/// the tag built by MakeSystemTag to CreateTag. The same mapping is repeated in each collection
 	/// method below.
 	/// </summary>
 	[return: System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.U1)]
@@ -345,7 +325,7 @@ internal partial class Module1
 		{
 			tagType = ESystemTagType.SharedCollection;
 		}
-		return fut(database, MakeSystemTag(tagType, InCollectionName));
+		return CreateTag(database, MakeSystemTag(tagType, InCollectionName));
 	}
 
 	/// <summary>
@@ -364,12 +344,12 @@ internal partial class Module1
 		{
 			tagType = ESystemTagType.SharedCollection;
 		}
-		return fuu(database, MakeSystemTag(tagType, InCollectionName));
+		return DestroyTag(database, MakeSystemTag(tagType, InCollectionName));
 	}
 
 	/// <summary>
-	/// Tags each name in InAssetFullNames with the collection's system tag through ful. The bool
-	/// result comes straight from ful.
+	/// Tags each name in InAssetFullNames with the collection's system tag through AddTagToAssets.
+	/// The bool result comes straight from AddTagToAssets.
 	/// </summary>
 	[return: System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.U1)]
 	internal static unsafe bool AddAssetsToCollection(FGameAssetDatabase* database, string InCollectionName, EGADCollectionType InType, System.Collections.Generic.ICollection<string> InAssetFullNames)
@@ -383,12 +363,12 @@ internal partial class Module1
 		{
 			tagType = ESystemTagType.SharedCollection;
 		}
-		return ful(database, InAssetFullNames, MakeSystemTag(tagType, InCollectionName));
+		return AddTagToAssets(database, InAssetFullNames, MakeSystemTag(tagType, InCollectionName));
 	}
 
 	/// <summary>
-	/// Removes the collection's system tag from the given assets through fum. The tag is built
-	/// exactly as when adding.
+	/// Removes the collection's system tag from the given assets through RemoveTagFromAssets. The
+	/// tag is built exactly as when adding.
 	/// </summary>
 	[return: System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.U1)]
 	internal static unsafe bool RemoveAssetsFromCollection(FGameAssetDatabase* database, string InCollectionName, EGADCollectionType InType, System.Collections.Generic.ICollection<string> InAssetFullNames)
@@ -402,13 +382,13 @@ internal partial class Module1
 		{
 			tagType = ESystemTagType.SharedCollection;
 		}
-		return fum(database, InAssetFullNames, MakeSystemTag(tagType, InCollectionName));
+		return RemoveTagFromAssets(database, InAssetFullNames, MakeSystemTag(tagType, InCollectionName));
 	}
 
 	/// <summary>
 	/// Builds one collection tag per name, with the list pre-sized to the input count. These tags
-	/// go in fuq's second slot, like QueryAssetsWithAnyTags, with an empty first list. Two names
-	/// give two tags, and the query uses both.
+	/// go in QueryAssets' second slot, like QueryAssetsWithAnyTags, with an empty first list. Two
+	/// names give two tags, and the query uses both.
 	/// </summary>
 	internal static unsafe void QueryAssetsInCollections(FGameAssetDatabase* database, System.Collections.Generic.ICollection<string> InCollectionName, EGADCollectionType InType, ref System.Collections.Generic.List<string> OutAssetFullNames)
 	{
@@ -419,12 +399,12 @@ internal partial class Module1
 			collectionTags.Add(MakeSystemTag(tagType, collectionName));
 		}
 		var noTags = new System.Collections.Generic.List<string>();
-		fuq(database, noTags, collectionTags, ref OutAssetFullNames);
+		QueryAssets(database, noTags, collectionTags, ref OutAssetFullNames);
 	}
 
 	/// <summary>
-	/// Looks up a single collection through fup rather than fuq. The tag is built as in the other
-	/// collection methods.
+	/// Looks up a single collection through QueryAssetsWithTag rather than QueryAssets. The tag is
+	/// built as in the other collection methods.
 	/// </summary>
 	internal static unsafe void QueryAssetsInCollection(FGameAssetDatabase* database, string InCollectionName, EGADCollectionType InType, ref System.Collections.Generic.List<string> OutAssetFullNames)
 	{
@@ -437,9 +417,7 @@ internal partial class Module1
 		{
 			tagType = ESystemTagType.SharedCollection;
 		}
-		string collectionTag;
-		collectionTag = MakeSystemTag(tagType, InCollectionName);
-		fup(database, collectionTag, ref OutAssetFullNames);
+		QueryAssetsWithTag(database, MakeSystemTag(tagType, InCollectionName), ref OutAssetFullNames);
 	}
 
 	/// <summary>
@@ -473,15 +451,12 @@ internal partial class Module1
 	/// </summary>
 	internal static ESystemTagType GetSystemTagType(string Tag)
 	{
-		if (Tag.Length > 0 && Tag[0] == '[' && Tag.Length > 0 && Tag[0] == '[')
+		if (Tag.Length > 0 && Tag[0] == '[')
 		{
-			int typeIndex;
 			var closingIndex = Tag.IndexOf(']');
 			if (closingIndex != -1)
 			{
-				string typeName;
-				typeName = Tag.Substring(1, closingIndex - 1);
-				typeIndex = System.Array.IndexOf(GADDefs.SystemTagTypeNames, typeName);
+				var typeIndex = System.Array.IndexOf(GADDefs.SystemTagTypeNames, Tag.Substring(1, closingIndex - 1));
 				if (typeIndex != -1)
 				{
 					return (ESystemTagType)typeIndex;
@@ -498,17 +473,15 @@ internal partial class Module1
 	/// </summary>
 	internal static string GetSystemTagValue(string Tag)
 	{
-		if (Tag.Length > 0 && Tag[0] == '[' && Tag.Length > 0 && Tag[0] == '[')
+		if (Tag.Length > 0 && Tag[0] == '[')
 		{
-			string value;
-			int delimiterIndex;
 			var closingIndex = Tag.IndexOf(']');
 			if (closingIndex != -1)
 			{
-				value = Tag.Substring(closingIndex + 1);
+				var value = Tag.Substring(closingIndex + 1);
 				if (IsCollectionTag(Tag, EGADCollectionType.Private))
 				{
-					delimiterIndex = value.IndexOf(GADDefs.PrivateCollectionUserDelimiter);
+					var delimiterIndex = value.IndexOf(GADDefs.PrivateCollectionUserDelimiter);
 					if (delimiterIndex != -1)
 					{
 						value = value.Substring(delimiterIndex + 1);
@@ -523,14 +496,14 @@ internal partial class Module1
 	/// <summary>
 	/// Joins '[', the type's name from SystemTagTypeNames, ']' and the value. For example, type
 	/// name "N" and value "Foo" give "[N]Foo". The enum value must be a valid index into that
-	/// array. Private-collection values pass through fvi first, and GetSystemTagValue later cuts
-	/// the value at the private delimiter.
+	/// array. Private-collection values pass through AddUserToPrivateCollectionName first, and
+	/// GetSystemTagValue later cuts the value at the private delimiter.
 	/// </summary>
 	internal static string MakeSystemTag(ESystemTagType InSystemTagType, string TagValue)
 	{
 		if (InSystemTagType == ESystemTagType.PrivateCollection)
 		{
-			TagValue = fvi(TagValue);
+			TagValue = AddUserToPrivateCollectionName(TagValue);
 		}
 		return '[' + GADDefs.SystemTagTypeNames[(int)InSystemTagType] + ']' + TagValue;
 	}
@@ -551,23 +524,14 @@ internal partial class Module1
 		{
 			tagType = ESystemTagType.SharedCollection;
 		}
-		int matches;
-		if (Tag.Length > 0 && Tag[0] == '[' && GetSystemTagType(Tag) == tagType)
-		{
-			matches = 1;
-		}
-		else
-		{
-			matches = 0;
-		}
-		return matches != 0;
+		return Tag.Length > 0 && Tag[0] == '[' && GetSystemTagType(Tag) == tagType;
 	}
 
 	/// <summary>
-	/// Returns the name field at byte 8 converted to a managed string by gcw.
+	/// Returns the name field at byte 8 converted to a managed string by ToManagedString.
 	/// </summary>
 	internal static unsafe string GetNameFieldString(FGameAssetDatabase* database)
 	{
-		return gcw((FString*)((nint)database + 8));
+		return ToManagedString((FString*)((nint)database + 8));
 	}
 }
