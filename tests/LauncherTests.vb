@@ -105,8 +105,8 @@ Public Class LauncherTests
         Using form As New Launcher
             SetField(form, "blPlayEnabled", True)
             SetField(form, "stGameExecutable", game)
-            SetField(form, "t", New Threading.Thread(New Threading.ThreadStart(AddressOf Application.DoEvents)))
-            SetField(form, "t2", GetField(form, "t"))
+            SetField(form, "thNotes", New Threading.Thread(New Threading.ThreadStart(AddressOf Application.DoEvents)))
+            SetField(form, "thCheckPatch", GetField(form, "thNotes"))
             CallPrivate(form, "butPlay_Click", form, EventArgs.Empty)
         End Using
         Assert.That(WaitForFile(Path.Combine(Path.GetDirectoryName(game), "NowGame.args")), [Is].EqualTo("-hdL7jhsD"))

@@ -77,8 +77,8 @@ Partial Public Class frmMain
     Public Const EM_LINESCROLL As Integer = &HB6
     Dim intLines As Integer = 0
     Dim intLine As Integer = 0
-    Dim t As Thread
-    Dim t2 As Thread
+    Dim thNotes As Thread
+    Dim thCheckPatch As Thread
     Dim inTopY As Integer = 140
     Dim inBottomY As Integer = 338
 
@@ -129,14 +129,14 @@ Partial Public Class frmMain
             End If
 
             'Set up the background process thread.
-            t = New Thread(New ThreadStart(AddressOf BackgroundProcess))
-            t.IsBackground = True
-            t.Start()
+            thNotes = New Thread(New ThreadStart(AddressOf BackgroundProcess))
+            thNotes.IsBackground = True
+            thNotes.Start()
 
             'Set up the patching system.
-            t2 = New Thread(New ThreadStart(AddressOf CheckPatch))
-            t2.IsBackground = True
-            t2.Start()
+            thCheckPatch = New Thread(New ThreadStart(AddressOf CheckPatch))
+            thCheckPatch.IsBackground = True
+            thCheckPatch.Start()
 
             'Check if music is enabled.
             If My.Settings.MusicEnabled = True Then
@@ -198,8 +198,8 @@ Partial Public Class frmMain
                 objProgram.StartInfo.FileName = stGameExecutable
                 objProgram.StartInfo.Arguments = stGameArguments
                 objProgram.Start()
-                If t.ThreadState = Threading.ThreadState.Running Then t.Abort()
-                If t2.ThreadState = Threading.ThreadState.Running Then t2.Abort()
+                If thNotes.ThreadState = Threading.ThreadState.Running Then thNotes.Abort()
+                If thCheckPatch.ThreadState = Threading.ThreadState.Running Then thCheckPatch.Abort()
                 Application.Exit()
             End If
         Catch ex As Exception
@@ -277,7 +277,7 @@ Partial Public Class frmMain
     Private Sub tmrScrolling_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tmrScrolling.Tick
         Dim inTarget As Integer = MousePosition.Y - Me.Top
         Dim intTargetLine As Integer
-        Dim inPercent As Integer
+        Dim intPercent As Integer
 
         If blScrolling Then
             If inTarget < inTopY + butScrollBar.Height / 2 Then
@@ -289,8 +289,8 @@ Partial Public Class frmMain
             End If
         End If
 
-        inPercent = (butScrollBar.Top - (inBottomY - inTopY)) / (inBottomY - inTopY) * 100 + 29
-        intTargetLine = inPercent * intLines / 100
+        intPercent = (butScrollBar.Top - (inBottomY - inTopY)) / (inBottomY - inTopY) * 100 + 29
+        intTargetLine = intPercent * intLines / 100
 
         If Not intTargetLine = intLine Then
             SendMessage(rtNotes.Handle, EM_LINESCROLL, 0, intTargetLine - intLine)
@@ -302,7 +302,6 @@ Partial Public Class frmMain
         Dim timeSpan As System.TimeSpan
         Dim available As Long = 0
         Dim eta As String = ""
-        Dim currentTracker As MonoTorrent.Client.Tracker.Tracker
 
         If Not manager.State = TorrentState.Stopped Then
             stConsole = "Downloading " & manager.Torrent.Name & "..."
@@ -321,18 +320,18 @@ Partial Public Class frmMain
 
                     stConsole += vbCrLf + vbCrLf + "Download Rate:    " + (engine.TotalDownloadSpeed / 1024).ToString(",0.00") + " KB/s"
                     stConsole += vbCrLf + "Upload Rate:    " + (engine.TotalUploadSpeed / 1024).ToString(",0.00") + " KB/s"
-                    stConsole += vbCrLf + vbCrLf + "Connections:    " + (engine.ConnectionManager.OpenConnections).ToString
+                    stConsole += vbCrLf + vbCrLf + "Connections:    " + engine.ConnectionManager.OpenConnections.ToString
                     stConsole += vbCrLf + ((totalDownloaded / 1024) / 1024).ToString(",0.00 MB") + " / " + ((totalSize / 1024) / 1024).ToString(",0.00 MB")
                     stConsole += vbCrLf + vbCrLf + "Progress:    " & Math.Floor(manager.Progress).ToString & "%"
 
                     If engine.TotalDownloadSpeed > 0 Then
-                        available = totalSize - (totalDownloaded)
+                        available = totalSize - totalDownloaded
 
                         If available < 0 Then
                             available = 0
                             eta = "Less than a minute"
                         Else
-                            timeSpan = TimeSpan.FromSeconds(CDbl((available) / engine.TotalDownloadSpeed))
+                            timeSpan = TimeSpan.FromSeconds(available / engine.TotalDownloadSpeed)
                             eta = ""
 
                             If Not timeSpan.Hours = 0 Then eta += timeSpan.Hours.ToString & " hour "
@@ -352,7 +351,6 @@ Partial Public Class frmMain
 
                 '''Set the progress bar and taskbar thumb location.
                 inPercent = Math.Floor(manager.Progress)
-                currentTracker = manager.TrackerManager.CurrentTracker
             End If
         End If
     End Sub
@@ -407,9 +405,9 @@ Partial Public Class frmMain
 
     Private Sub CheckPatch()
         Try
-            Dim stRevisionData, stGameVersion, stLauncherVersion As String
+            Dim stRevisionData, stGameVersion, stThatLauncherHash As String
 
-            stLauncherVersion = ""
+            stThatLauncherHash = ""
             stRevisionData = ""
             stGameVersion = ""
 
@@ -444,10 +442,10 @@ Partial Public Class frmMain
                 Dim stThatLauncher As Stream = wrThatLauncher.OpenRead(stHashURL)
 
                 Using srLauncher As New StreamReader(stThatLauncher)
-                    stLauncherVersion = srLauncher.ReadToEnd()
+                    stThatLauncherHash = srLauncher.ReadToEnd()
                 End Using
 
-                If Not stLauncherVersion = stLauncherHash Then
+                If Not stThatLauncherHash = stLauncherHash Then
                     Process.Start(stUpdaterFile)
                     Me.Invoke(New MethodInvoker(AddressOf Close))
                     Exit Sub
@@ -544,16 +542,13 @@ Partial Public Class frmMain
             stConsole = "Downloading patch contents..." & vbCrLf
             blDownloading = True
 
-            ''Create a temporary torrent.
-            Dim temp As Torrent = Nothing
-
-            settings = New EngineSettings(stDownloadsPath, CInt(My.Settings.TorrentPort))
+            settings = New EngineSettings(stDownloadsPath, My.Settings.TorrentPort)
             settings.PreferEncryption = False
             settings.AllowedEncryption = MonoTorrent.Client.Encryption.EncryptionTypes.All
-            settings.GlobalMaxUploadSpeed = CInt(My.Settings.UploadLimit * 1024)
-            settings.GlobalMaxDownloadSpeed = CInt(My.Settings.DownloadLimit * 1024)
+            settings.GlobalMaxUploadSpeed = My.Settings.UploadLimit * 1024
+            settings.GlobalMaxDownloadSpeed = My.Settings.DownloadLimit * 1024
 
-            Dim tSettings = New TorrentSettings(20, CInt(My.Settings.MaxConnections), CInt(My.Settings.DownloadLimit * 1024), CInt(My.Settings.UploadLimit * 1024))
+            Dim tSettings = New TorrentSettings(20, My.Settings.MaxConnections, My.Settings.DownloadLimit * 1024, My.Settings.UploadLimit * 1024)
             tSettings.EnablePeerExchange = True
             tSettings.UseDht = True
             tSettings.ConnectionRetentionFactor = 0
@@ -581,11 +576,7 @@ Partial Public Class frmMain
                 stWebSeedURLs = srWebSeeds.ReadToEnd()
             End Using
 
-            Dim strSeeds() As String = stWebSeedURLs.Split(vbLf)
-
-            Dim port As Integer
-
-            port = CInt(My.Settings.TorrentPort)
+            Dim port As Integer = My.Settings.TorrentPort
 
             Dim listener As DhtListener = New DhtListener(New IPEndPoint(Net.IPAddress.Any, port))
             dht = New DhtEngine(listener)

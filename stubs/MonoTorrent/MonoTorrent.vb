@@ -96,15 +96,6 @@ Namespace MonoTorrent.Client.Encryption
     End Enum
 End Namespace
 
-Namespace MonoTorrent.Client.Tracker
-    Public Class Tracker
-    End Class
-
-    Public Class TrackerManager
-        Public Property CurrentTracker As Tracker
-    End Class
-End Namespace
-
 Namespace MonoTorrent.Client
     Public Class EngineSettings
         Public Property SavePath As String
@@ -207,7 +198,6 @@ Namespace MonoTorrent.Client
         Public ReadOnly Property Torrent As Common.Torrent
         Public ReadOnly Property SavePath As String
         Public ReadOnly Property Settings As TorrentSettings
-        Public ReadOnly Property TrackerManager As New Tracker.TrackerManager
         Public Property State As Common.TorrentState = Common.TorrentState.Stopped
         Public Event TorrentStateChanged As EventHandler(Of TorrentStateChangedEventArgs)
 
