@@ -53,8 +53,6 @@ Public Class frmMain
 
     Private Sub ThreadedStuff()
         Try
-            Dim boContinue As Boolean = True
-
             If File.Exists(stLauncherExe) = False Then
                 Throw New Exception("Unable to find launcher!")
             End If
@@ -84,7 +82,6 @@ Public Class frmMain
             End If
 
             stConsole = "Checking for support updates..."
-            Dim wbClientSupport As New WebClient
             Dim stmSupport As Stream = wbClient.OpenRead(stSupportHashURL)
             Dim stSupHashStore As String
             Using objSupReader As New StreamReader(stmSupport)
