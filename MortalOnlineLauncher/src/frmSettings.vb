@@ -83,7 +83,6 @@ Public Class frmSettings
         ' Get_INI_Values maps back using MaxShadowResolution only, so changing these numbers means
         ' changing that mapping too.
         If tbShadowQuality.Value = 0 Then
-            tbShadowQuality.Value = 0
             objIniFile.Write("SystemSettings", "DynamicShadows", False)
         Else
             objIniFile.Write("SystemSettings", "DynamicShadows", True)
@@ -301,7 +300,7 @@ Public Class frmSettings
     End Sub
 
     'Ensure input is a number
-    Private Function TrapKey(ByVal KCode As String) As Boolean
+    Private Function TrapKey(ByVal KCode As Integer) As Boolean
         ' Character codes 48 to 57 (digits 0 to 9) and 8 (backspace) return False and are let
         ' through. Any other code returns True, so Text_KeyPress marks the key handled and it is
         ' dropped.
